@@ -99,6 +99,11 @@ Public Class clsPersistantTCPClient
 
     Public Sub DisconnectFromServer()
 
+        ' The worker writes what is still queued first; a dead link holds this for 5 seconds at most.
+        Dim dtGiveUp As DateTime = Now.AddSeconds(5)
+        While commandQueue.Count > 0 And Now < dtGiveUp
+            System.Threading.Thread.Sleep(10)
+        End While
         DisconnectRequest = True
 
         If client IsNot Nothing Then

@@ -42,7 +42,7 @@ Public Class frmMain
 
     ''' <summary>
     ''' Downloads the feed into _SaveScoresPath. URL, user name and password must all be non-blank.
-    ''' Returns False on a blank field, a WebException or a blank body.
+    ''' Returns False on a blank field, a WebException, a blank body or a copy that can't be written.
     ''' </summary>
     Private Function RequestScoresXML2() As Boolean
         '***********************************************************************
@@ -90,7 +90,7 @@ Public Class frmMain
                         If String.IsNullOrEmpty(sResponse.Trim) = False Then
                             If WriteResponsetoXML(sResponse) = False Then
                                 LOG("Error Writing Local XML Copy.", MessageType.IsError)
-                                Return True
+                                Return False
                             Else
                                 failure = False
                             End If
@@ -303,7 +303,7 @@ Public Class frmMain
             GameMonth = xpGameChild.Current.GetAttribute("month", "").ToString
             GameDate = xpGameChild.Current.GetAttribute("date", "").ToString
 
-            Dim dtThisGame As DateTime
+            Dim dtThisGame As DateTime = Nothing
 
             If GameYear.Trim <> "" And GameMonth.Trim <> "" And GameDate.Trim <> "" Then
                 If IsNumeric(GameYear.Trim) And IsNumeric(GameMonth.Trim) And IsNumeric(GameDate.Trim) Then
@@ -315,7 +315,7 @@ Public Class frmMain
 
                     End Try
 
-                    If dtThisGame.Year.ToString <> "0001" Then
+                    If dtThisGame.Year.ToString("0000") <> "0001" Then
                         Dim bYear As Boolean = False
                         ' The feed date is compared as-is with the local calendar date;
                         ' GameTimeAdjust is not applied to it.
@@ -345,8 +345,8 @@ Public Class frmMain
                                     iMon = iMon + _OTSSettings.GameTimeAdjust
 
                                     If iMon > 0 Then
-                                        If iMon > 12 Then
-                                            iMon = iMon - 12
+                                        If iMon >= 12 Then
+                                            If iMon > 12 Then iMon = iMon - 12
                                             GameTSM = "P"
                                         End If
                                         sTMR = iMon.ToString & ":" & Minute.ToString & GameTSM
@@ -391,7 +391,8 @@ Public Class frmMain
                             End Select
 
                             Dim bGetOut2 As Boolean = False
-                            ' Status 1 is kept only with ShowPreGame and shows "PreGame". Status 4
+                            ' Status 1 is kept only with ShowPreGame and shows the start time, or
+                            ' "PreGame" where the feed gives no usable time. Status 4
                             ' is kept only with ShowFinalGame and shows "Final". Status 2, status
                             ' 3 and any other id are kept with the quarter text.
                             Select Case GameStatus.Trim
@@ -399,7 +400,7 @@ Public Class frmMain
                                     'Game Has not started / pregame
                                     If _OTSSettings.ShowPreGame = True Then
                                         bGetOut2 = False
-                                        sQ = "PreGame"
+                                        sQ = If(sTMR <> "", sTMR, "PreGame")
                                     Else
                                         bGetOut2 = True
                                     End If
@@ -1107,6 +1108,7 @@ CloseLoops1:
         txtUserName.Text = _OTSSettings.HTTP_Username.Trim
         txtPassword.Text = _OTSSettings.HTTP_Pswd.Trim
         chkShowPreGame.Checked = _OTSSettings.ShowPreGame
+        chkShowFinalGames.Checked = _OTSSettings.ShowFinalGame
         chkOnlyGamesFromToday.Checked = _OTSSettings.OnlyGamesToday
         ' FindStringExact returns -1 when no item matches, and that clears the selection.
         cbox_NameSRC.SelectedIndex = cbox_NameSRC.FindStringExact(_OTSSettings.XPathNameSrc.Trim)
@@ -1488,6 +1490,13 @@ CloseLoops1:
                 End If
 
             End If
+        End If
+    End Sub
+
+    Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles Button2.Click
+        If lstReplaceCurrNames.SelectedIndex >= 0 Then
+            UpdateReplacementList(lstReplaceCurrNames.Items(lstReplaceCurrNames.SelectedIndex).ToString, "")
+            txtReplaceWith.Text = ""
         End If
     End Sub
 
