@@ -9,7 +9,9 @@ Public Class NameListTests
         Return Parse(Game("Boston", "Miami"), Game("Chicago", "Denver")).Select(Function(g) g.HomeName).ToArray()
     End Function
 
-    Private Shared Sub SelectName(list As ListBox, name As String)
+    ''' <summary>Opens the list's tab, as a user must before its buttons answer, and selects the name.</summary>
+    Private Sub SelectName(list As ListBox, name As String)
+        Form.tbMain.SelectedTab = CType(list.Parent, TabPage)
         list.SetSelected(list.Items.IndexOf(name), True)
     End Sub
 
@@ -17,7 +19,6 @@ Public Class NameListTests
     Public Sub ExcludedNamesLeaveThePickerSkipTheirGamesAndComeBackAtStart()
         StartForm()
         HomeNames()
-        Form.tbMain.SelectedTab = Form.tbPgExclude
         SelectName(Form.lstCurrentHomeTeams, "Boston")
         SelectName(Form.lstCurrentHomeTeams, "Denver")
         Form.btnAdd2Exclude.PerformClick()
@@ -32,7 +33,6 @@ Public Class NameListTests
         Assert.Equal({"Boston", "Denver"}, Form.lstCurrentExclusions.Items.Cast(Of String))
         Assert.Empty(HomeNames())
 
-        Form.tbMain.SelectedTab = Form.tbPgExclude
         SelectName(Form.lstCurrentExclusions, "Denver")
         Form.btnDelete.PerformClick()
         Assert.Equal({"Chicago"}, HomeNames())
@@ -42,7 +42,6 @@ Public Class NameListTests
     Public Sub AReplacementIsSavedSentToTheGraphicsAndDroppedByRemoveSelected()
         StartForm()
         HomeNames()
-        Form.tbMain.SelectedTab = Form.tbPgReplace
         SelectName(Form.lstReplaceCurrNames, "Boston")
         Form.txtReplaceWith.Text = "Celtics"
         Form.btnUpdateReplace.PerformClick()
@@ -56,7 +55,6 @@ Public Class NameListTests
         Tick(Form.tmrStepper)
         Assert.Equal("[P0*Celtics*OTS0_HomeName*]", Graphics.WaitForCommands(1)(0))
 
-        Form.tbMain.SelectedTab = Form.tbPgReplace
         SelectName(Form.lstReplaceCurrNames, "Boston")
         Assert.Equal("Celtics", Form.txtReplaceWith.Text)
         Form.Button2.PerformClick()
@@ -69,7 +67,6 @@ Public Class NameListTests
     Public Sub SavingABlankReplacementDropsTheMapping()
         StartForm()
         HomeNames()
-        Form.tbMain.SelectedTab = Form.tbPgReplace
         SelectName(Form.lstReplaceCurrNames, "Miami")
         Form.txtReplaceWith.Text = "Heat"
         Form.btnUpdateReplace.PerformClick()
