@@ -61,12 +61,15 @@ Public Class clsPersistantTCPClient
         backgroundWorker.WorkerReportsProgress = True
         AddHandler backgroundWorker.DoWork, AddressOf BackgroundWorker_DoWork
         AddHandler backgroundWorker.ProgressChanged, AddressOf BackgroundWorker_ProgressChanged
+        AddHandler backgroundWorker.RunWorkerCompleted, AddressOf BackgroundWorker_RunWorkerCompleted
 
     End Sub
 
     'Queue a command to be sent to the server.
     Public Sub EnqueueCommand(ByVal bCommand As Byte())
-        commandQueue.Add(bCommand)
+        SyncLock commandQueue
+            commandQueue.Add(bCommand)
+        End SyncLock
     End Sub
 
     Public Sub ConnectToServer()
@@ -92,8 +95,9 @@ Public Class clsPersistantTCPClient
             RaiseEvent ConnectError(strDescr) 'so we don't get exception here
         End Try
 
-        ' Runs whether or not the connect succeeded, so reconnecting is left to the loop.
-        backgroundWorker.RunWorkerAsync()
+        ' Runs whether or not the connect succeeded, so reconnecting is left to the loop. A loop
+        ' still running from before a disconnect carries on, or is started again when it ends.
+        If backgroundWorker.IsBusy = False Then backgroundWorker.RunWorkerAsync()
 
     End Sub
 
@@ -131,13 +135,17 @@ Public Class clsPersistantTCPClient
         While (False = DisconnectRequest)
             Try
                 If client Is Nothing OrElse client.Connected = False Then
-                    ' Waits 5 seconds before each reconnect attempt.
+                    ' Waits 5 seconds before each reconnect attempt; a disconnect meanwhile ends the loop.
                     System.Threading.Thread.Sleep(5000)
+                    If DisconnectRequest = True Then Exit While
                     ' Commands queued for the old connection are dropped; only the on-connect
                     ' message is queued again.
-                    commandQueue.Clear()
+                    SyncLock commandQueue
+                        commandQueue.Clear()
+                    End SyncLock
                     RaiseEvent ReConnect()
 
+                    If client IsNot Nothing Then client.Close()
                     client = New TcpClient()
                     client.Connect(Server_IPAddress, Server_Port)
 
@@ -172,7 +180,9 @@ Public Class clsPersistantTCPClient
                         End Try
 
                         ' Removed even if the write failed, so a failed command is not retried.
-                        commandQueue.RemoveAt(0)
+                        SyncLock commandQueue
+                            commandQueue.RemoveAt(0)
+                        End SyncLock
                     End If
                     dtLastIO = Now
                 ElseIf Now > dtLastIO.AddMilliseconds(client_rcv_timeout) Then
@@ -183,7 +193,7 @@ Public Class clsPersistantTCPClient
             Catch ex As Exception
                 Console.WriteLine("Error: " + ex.Message)
                 ' Closing the client makes the next pass reconnect.
-                If client.Connected = True Then client.Close()
+                If client IsNot Nothing AndAlso client.Connected = True Then client.Close()
                 Dim strDescr As String = ""
                 If ex.Message IsNot Nothing Then strDescr = ex.Message
                 RaiseEvent ConnectError(strDescr) 'so we don't get exception here
@@ -200,6 +210,11 @@ Public Class clsPersistantTCPClient
         Dim sMessage As Byte() = DirectCast(e.UserState, Byte())
         RaiseEvent DataReceived(sMessage)
 
+    End Sub
+
+    'A connect that came while the loop was ending starts it again.
+    Private Sub BackgroundWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs)
+        If DisconnectRequest = False Then backgroundWorker.RunWorkerAsync()
     End Sub
 
     #End Region

@@ -21,6 +21,14 @@ Public Class LinkTests
         Link.EnqueueCommand(Encoding.ASCII.GetBytes(command))
     End Sub
 
+    ''' <summary>The server drops the link; the first write after it meets the reset, the second one fails.</summary>
+    Private Sub DropLink()
+        Graphics.Clients(0).Client.Close()
+        Send("[lost]")
+        Threading.Thread.Sleep(200)
+        Send("[lost]")
+    End Sub
+
     <Fact>
     Public Sub CommandsGoOutInQueueOrderAfterTheOnConnectMessage()
         Link.OnConnectMessage = "[hello]"
@@ -31,6 +39,36 @@ Public Class LinkTests
 
         Assert.True(Graphics.WaitFor(Function() Graphics.Text.Length >= 31))
         Assert.Equal("[hello][P0*a**][P1*b**][P2*c**]", Graphics.Text)
+    End Sub
+
+    <Fact>
+    Public Sub CommandsQueuedWhileTheLinkSendsAreNeitherLostNorRepeated()
+        Connect()
+        Dim expected As New StringBuilder()
+        For i As Integer = 1 To 4000
+            Send("[" & i & "]")
+            expected.Append("[" & i & "]")
+            ' The last thousand go in while the link is sending the first ones.
+            If i > 3000 Then Threading.Thread.SpinWait(2000)
+        Next
+
+        Graphics.WaitFor(Function() Graphics.Text.Length >= expected.Length, 30)
+        Assert.Equal(expected.ToString(), Graphics.Text)
+    End Sub
+
+    <Fact>
+    Public Sub AConnectAfterADisconnectOpensTheLinkAgain()
+        Link.OnConnectMessage = "[hello]"
+        Connect()
+        Assert.True(Graphics.WaitFor(Function() Graphics.Text = "[hello]"))
+        DropLink()
+        Threading.Thread.Sleep(200)
+
+        ' The worker is waiting to reconnect when the link is closed and opened again.
+        Link.DisconnectFromServer()
+        Link.ConnectToServer()
+
+        Assert.True(Graphics.WaitFor(Function() Graphics.Text = "[hello][hello]", 10))
     End Sub
 
     <Fact>
@@ -47,12 +85,8 @@ Public Class LinkTests
         Connect()
         Assert.True(Graphics.WaitFor(Function() Graphics.Text = "[hello]"))
 
-        Graphics.Clients(0).Client.Close()
         Dim dropped As DateTime = Now
-        ' The first write after the drop meets the reset, the second one fails.
-        Send("[lost]")
-        Threading.Thread.Sleep(200)
-        Send("[lost]")
+        DropLink()
 
         Assert.True(Graphics.WaitFor(Function() Graphics.Text = "[hello][hello]", 10))
         Assert.True(Now - dropped > TimeSpan.FromSeconds(4.5))
