@@ -42,7 +42,8 @@ Public Class frmMain
 
     ''' <summary>
     ''' Downloads the feed into _SaveScoresPath. URL, user name and password must all be non-blank.
-    ''' Returns False on a blank field, a WebException, a blank body or a copy that can't be written.
+    ''' Returns False on a blank field, a WebException, a status other than OK, a blank body or a
+    ''' copy that can't be written.
     ''' </summary>
     Private Function RequestScoresXML2() As Boolean
         '***********************************************************************
@@ -102,6 +103,7 @@ Public Class frmMain
                     End Using
                 Else
                     LOG("HttpStatusCode Error: " & myHttpWebResponse.StatusDescription, MessageType.IsError)
+                    failure = True
                 End If
             End Using
 
@@ -1077,6 +1079,7 @@ CloseLoops1:
             Catch ex As Exception
                 If ex.Message IsNot Nothing Then
                 End If
+                If c IsNot Nothing Then c.Close()
                 Return False
             End Try
 
@@ -1204,7 +1207,7 @@ CloseLoops1:
                     _lst.Clear()
                     For Each line In sWorking
                         If String.IsNullOrEmpty(line.Trim) = False Then
-                            If _lst.Contains(line) = False Then
+                            If _lst.Contains(line.Trim) = False Then
                                 _lst.Add(line.Trim)
                             End If
 
@@ -1403,9 +1406,8 @@ CloseLoops1:
                 sWork = CType(itm, String)
                 If sWork.Trim <> "" Then
                     Dim iIndex As Integer = -1
-                    ' FindString matches case-insensitively by prefix and returns the first item
-                    ' that starts with sWork.
-                    iIndex = lstCurrentHomeTeams.FindString(sWork)
+                    ' FindStringExact returns the item that is sWork, ignoring case.
+                    iIndex = lstCurrentHomeTeams.FindStringExact(sWork)
                     If iIndex >= 0 Then
                         lstCurrentHomeTeams.Items.RemoveAt(iIndex)
                     End If

@@ -37,6 +37,9 @@ Public Class DownloadTests
         Using refused As New FeedListener(401, "")
             Assert.False(Download(refused.Url))
         End Using
+        Using accepted As New FeedListener(202, Feed(Game("Boston", "Miami")))
+            Assert.False(Download(accepted.Url))
+        End Using
         Using empty As New FeedListener(200, "  ")
             Assert.False(Download(empty.Url))
         End Using

@@ -84,6 +84,17 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub ACorruptSettingsFileStartsNothingAndIsLeftFreeForSave()
+        Directory.CreateDirectory(DataFolder)
+        File.WriteAllText(Path.Combine(DataFolder, "otssettings.pgm"), "<clsTSNSettings><broken")
+        Form = New frmMain()
+        Form.Show()
+
+        Assert.False(Form.tmrStart.Enabled)
+        File.WriteAllText(Path.Combine(DataFolder, "otssettings.pgm"), "")
+    End Sub
+
+    <Fact>
     Public Sub AStartWithoutSettingsRunsOnDefaultsAndAsksForAUrl()
         StartForm()
         Tick(Form.tmrStart)
