@@ -33,7 +33,7 @@ Partial Class frmMain
         Me.lblTimeAdjust = New System.Windows.Forms.Label()
         Me.txtTimeAdj = New System.Windows.Forms.TextBox()
         Me.cbox_NameSRC = New System.Windows.Forms.ComboBox()
-        Me.lblTeanNameSrc = New System.Windows.Forms.Label()
+        Me.lblTeamNameSrc = New System.Windows.Forms.Label()
         Me.lblDelayDesc = New System.Windows.Forms.Label()
         Me.txtDelay = New System.Windows.Forms.TextBox()
         Me.chkShowPreGame = New System.Windows.Forms.CheckBox()
@@ -54,19 +54,19 @@ Partial Class frmMain
         Me.tbMain = New System.Windows.Forms.TabControl()
         Me.tbPgStatus = New System.Windows.Forms.TabPage()
         Me.tbPgExclude = New System.Windows.Forms.TabPage()
-        Me.Label1 = New System.Windows.Forms.Label()
+        Me.lblCurrExclusions = New System.Windows.Forms.Label()
         Me.lblCurrNames = New System.Windows.Forms.Label()
         Me.btnSaveExclusions = New System.Windows.Forms.Button()
         Me.btnDelete = New System.Windows.Forms.Button()
         Me.btnAdd2Exclude = New System.Windows.Forms.Button()
         Me.lstCurrentExclusions = New System.Windows.Forms.ListBox()
-        Me.lstCurrentHomeTeams = New System.Windows.Forms.ListBox()
+        Me.lstCurrentTeamNames = New System.Windows.Forms.ListBox()
         Me.tbPgReplace = New System.Windows.Forms.TabPage()
         Me.txtReplaceWith = New System.Windows.Forms.TextBox()
         Me.lblRep_ReplaceWith = New System.Windows.Forms.Label()
         Me.lblRep_CurrTeamName = New System.Windows.Forms.Label()
         Me.btnUpdateReplace = New System.Windows.Forms.Button()
-        Me.Button2 = New System.Windows.Forms.Button()
+        Me.btnRemoveReplace = New System.Windows.Forms.Button()
         Me.lstReplaceCurrNames = New System.Windows.Forms.ListBox()
         Me.btnClearLog = New System.Windows.Forms.Button()
         Me.gbxSettings.SuspendLayout()
@@ -121,7 +121,7 @@ Partial Class frmMain
         Me.gbox_Options.Controls.Add(Me.lblTimeAdjust)
         Me.gbox_Options.Controls.Add(Me.txtTimeAdj)
         Me.gbox_Options.Controls.Add(Me.cbox_NameSRC)
-        Me.gbox_Options.Controls.Add(Me.lblTeanNameSrc)
+        Me.gbox_Options.Controls.Add(Me.lblTeamNameSrc)
         Me.gbox_Options.Controls.Add(Me.lblDelayDesc)
         Me.gbox_Options.Controls.Add(Me.txtDelay)
         Me.gbox_Options.Controls.Add(Me.chkShowPreGame)
@@ -170,14 +170,14 @@ Partial Class frmMain
         Me.cbox_NameSRC.Size = New System.Drawing.Size(82, 22)
         Me.cbox_NameSRC.TabIndex = 15
         '
-        'lblTeanNameSrc
+        'lblTeamNameSrc
         '
-        Me.lblTeanNameSrc.AutoSize = True
-        Me.lblTeanNameSrc.Location = New System.Drawing.Point(474, 69)
-        Me.lblTeanNameSrc.Name = "lblTeanNameSrc"
-        Me.lblTeanNameSrc.Size = New System.Drawing.Size(107, 14)
-        Me.lblTeanNameSrc.TabIndex = 16
-        Me.lblTeanNameSrc.Text = "Get Team Name from"
+        Me.lblTeamNameSrc.AutoSize = True
+        Me.lblTeamNameSrc.Location = New System.Drawing.Point(474, 69)
+        Me.lblTeamNameSrc.Name = "lblTeamNameSrc"
+        Me.lblTeamNameSrc.Size = New System.Drawing.Size(107, 14)
+        Me.lblTeamNameSrc.TabIndex = 16
+        Me.lblTeamNameSrc.Text = "Get Team Name from"
         '
         'lblDelayDesc
         '
@@ -341,13 +341,13 @@ Partial Class frmMain
         '
         'tbPgExclude
         '
-        Me.tbPgExclude.Controls.Add(Me.Label1)
+        Me.tbPgExclude.Controls.Add(Me.lblCurrExclusions)
         Me.tbPgExclude.Controls.Add(Me.lblCurrNames)
         Me.tbPgExclude.Controls.Add(Me.btnSaveExclusions)
         Me.tbPgExclude.Controls.Add(Me.btnDelete)
         Me.tbPgExclude.Controls.Add(Me.btnAdd2Exclude)
         Me.tbPgExclude.Controls.Add(Me.lstCurrentExclusions)
-        Me.tbPgExclude.Controls.Add(Me.lstCurrentHomeTeams)
+        Me.tbPgExclude.Controls.Add(Me.lstCurrentTeamNames)
         Me.tbPgExclude.Location = New System.Drawing.Point(4, 23)
         Me.tbPgExclude.Name = "tbPgExclude"
         Me.tbPgExclude.Padding = New System.Windows.Forms.Padding(3)
@@ -356,15 +356,15 @@ Partial Class frmMain
         Me.tbPgExclude.Text = "Exclusions"
         Me.tbPgExclude.UseVisualStyleBackColor = True
         '
-        'Label1
+        'lblCurrExclusions
         '
-        Me.Label1.AutoSize = True
-        Me.Label1.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.Label1.Location = New System.Drawing.Point(327, 17)
-        Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(176, 14)
-        Me.Label1.TabIndex = 6
-        Me.Label1.Text = "Current Excluded Team Names"
+        Me.lblCurrExclusions.AutoSize = True
+        Me.lblCurrExclusions.Font = New System.Drawing.Font("Arial", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblCurrExclusions.Location = New System.Drawing.Point(327, 17)
+        Me.lblCurrExclusions.Name = "lblCurrExclusions"
+        Me.lblCurrExclusions.Size = New System.Drawing.Size(176, 14)
+        Me.lblCurrExclusions.TabIndex = 6
+        Me.lblCurrExclusions.Text = "Current Excluded Team Names"
         '
         'lblCurrNames
         '
@@ -414,16 +414,16 @@ Partial Class frmMain
         Me.lstCurrentExclusions.Sorted = True
         Me.lstCurrentExclusions.TabIndex = 1
         '
-        'lstCurrentHomeTeams
+        'lstCurrentTeamNames
         '
-        Me.lstCurrentHomeTeams.FormattingEnabled = True
-        Me.lstCurrentHomeTeams.ItemHeight = 14
-        Me.lstCurrentHomeTeams.Location = New System.Drawing.Point(83, 34)
-        Me.lstCurrentHomeTeams.Name = "lstCurrentHomeTeams"
-        Me.lstCurrentHomeTeams.SelectionMode = System.Windows.Forms.SelectionMode.MultiSimple
-        Me.lstCurrentHomeTeams.Size = New System.Drawing.Size(160, 298)
-        Me.lstCurrentHomeTeams.Sorted = True
-        Me.lstCurrentHomeTeams.TabIndex = 0
+        Me.lstCurrentTeamNames.FormattingEnabled = True
+        Me.lstCurrentTeamNames.ItemHeight = 14
+        Me.lstCurrentTeamNames.Location = New System.Drawing.Point(83, 34)
+        Me.lstCurrentTeamNames.Name = "lstCurrentTeamNames"
+        Me.lstCurrentTeamNames.SelectionMode = System.Windows.Forms.SelectionMode.MultiSimple
+        Me.lstCurrentTeamNames.Size = New System.Drawing.Size(160, 298)
+        Me.lstCurrentTeamNames.Sorted = True
+        Me.lstCurrentTeamNames.TabIndex = 0
         '
         'tbPgReplace
         '
@@ -431,7 +431,7 @@ Partial Class frmMain
         Me.tbPgReplace.Controls.Add(Me.lblRep_ReplaceWith)
         Me.tbPgReplace.Controls.Add(Me.lblRep_CurrTeamName)
         Me.tbPgReplace.Controls.Add(Me.btnUpdateReplace)
-        Me.tbPgReplace.Controls.Add(Me.Button2)
+        Me.tbPgReplace.Controls.Add(Me.btnRemoveReplace)
         Me.tbPgReplace.Controls.Add(Me.lstReplaceCurrNames)
         Me.tbPgReplace.Location = New System.Drawing.Point(4, 23)
         Me.tbPgReplace.Name = "tbPgReplace"
@@ -477,14 +477,14 @@ Partial Class frmMain
         Me.btnUpdateReplace.Text = "Save"
         Me.btnUpdateReplace.UseVisualStyleBackColor = True
         '
-        'Button2
+        'btnRemoveReplace
         '
-        Me.Button2.Location = New System.Drawing.Point(83, 310)
-        Me.Button2.Name = "Button2"
-        Me.Button2.Size = New System.Drawing.Size(160, 23)
-        Me.Button2.TabIndex = 10
-        Me.Button2.Text = "Remove Selected"
-        Me.Button2.UseVisualStyleBackColor = True
+        Me.btnRemoveReplace.Location = New System.Drawing.Point(83, 310)
+        Me.btnRemoveReplace.Name = "btnRemoveReplace"
+        Me.btnRemoveReplace.Size = New System.Drawing.Size(160, 23)
+        Me.btnRemoveReplace.TabIndex = 10
+        Me.btnRemoveReplace.Text = "Remove Selected"
+        Me.btnRemoveReplace.UseVisualStyleBackColor = True
         '
         'lstReplaceCurrNames
         '
@@ -553,9 +553,9 @@ Partial Class frmMain
     Friend WithEvents btnDelete As System.Windows.Forms.Button
     Friend WithEvents btnAdd2Exclude As System.Windows.Forms.Button
     Friend WithEvents lstCurrentExclusions As System.Windows.Forms.ListBox
-    Friend WithEvents lstCurrentHomeTeams As System.Windows.Forms.ListBox
+    Friend WithEvents lstCurrentTeamNames As System.Windows.Forms.ListBox
     Friend WithEvents btnSaveExclusions As System.Windows.Forms.Button
-    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lblCurrExclusions As System.Windows.Forms.Label
     Friend WithEvents lblCurrNames As System.Windows.Forms.Label
     Friend WithEvents chkShowFinalGames As System.Windows.Forms.CheckBox
     Friend WithEvents lblPassword As System.Windows.Forms.Label
@@ -566,12 +566,12 @@ Partial Class frmMain
     Friend WithEvents lblRep_ReplaceWith As System.Windows.Forms.Label
     Friend WithEvents lblRep_CurrTeamName As System.Windows.Forms.Label
     Friend WithEvents btnUpdateReplace As System.Windows.Forms.Button
-    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents btnRemoveReplace As System.Windows.Forms.Button
     Friend WithEvents lstReplaceCurrNames As System.Windows.Forms.ListBox
     Friend WithEvents txtReplaceWith As System.Windows.Forms.TextBox
     Friend WithEvents gbox_Options As System.Windows.Forms.GroupBox
     Friend WithEvents cbox_NameSRC As System.Windows.Forms.ComboBox
-    Friend WithEvents lblTeanNameSrc As System.Windows.Forms.Label
+    Friend WithEvents lblTeamNameSrc As System.Windows.Forms.Label
     Friend WithEvents lblTimeAdjust As System.Windows.Forms.Label
     Friend WithEvents txtTimeAdj As System.Windows.Forms.TextBox
     Friend WithEvents chkOnlyGamesFromToday As System.Windows.Forms.CheckBox

@@ -1331,8 +1331,8 @@ CloseLoops1:
     Private Sub AddTeamName(ByVal Name As String)
         'Exclusions List
         If String.IsNullOrEmpty(Name) = False Then
-            If lstCurrentHomeTeams.Items.Contains(Name.Trim) = False And lstCurrentExclusions.Items.Contains(Name.Trim) = False Then
-                lstCurrentHomeTeams.Items.Add(Name.Trim)
+            If lstCurrentTeamNames.Items.Contains(Name.Trim) = False And lstCurrentExclusions.Items.Contains(Name.Trim) = False Then
+                lstCurrentTeamNames.Items.Add(Name.Trim)
             End If
 
             'Replace List
@@ -1350,12 +1350,12 @@ CloseLoops1:
     ''' so they apply at the next parse before Save. Then it removes them from the team picker.
     ''' </summary>
     Private Sub btnAdd2Exclude_Click(sender As System.Object, e As System.EventArgs) Handles btnAdd2Exclude.Click
-        If lstCurrentHomeTeams.SelectedIndex >= 0 Then
+        If lstCurrentTeamNames.SelectedIndex >= 0 Then
             'Get Name
-            If lstCurrentHomeTeams.SelectedItems Is Nothing = False Then
-                If lstCurrentHomeTeams.SelectedItems.Count > 1 Then
+            If lstCurrentTeamNames.SelectedItems Is Nothing = False Then
+                If lstCurrentTeamNames.SelectedItems.Count > 1 Then
                     Dim sTeamText As String = ""
-                    For Each item In lstCurrentHomeTeams.SelectedItems
+                    For Each item In lstCurrentTeamNames.SelectedItems
                         sTeamText = CType(item, String)
                         If String.IsNullOrEmpty(sTeamText.Trim) = False Then
                             If lstCurrentExclusions.Items.Contains(sTeamText.Trim) = False Then
@@ -1367,7 +1367,7 @@ CloseLoops1:
                     Next
 
                 Else
-                    Dim teamtext As String = lstCurrentHomeTeams.Items(lstCurrentHomeTeams.SelectedIndex).ToString
+                    Dim teamtext As String = lstCurrentTeamNames.Items(lstCurrentTeamNames.SelectedIndex).ToString
                     teamtext = teamtext.Trim
                     If String.IsNullOrEmpty(teamtext) = False Then
                         If lstCurrentExclusions.Items.Contains(teamtext) = False Then
@@ -1376,7 +1376,7 @@ CloseLoops1:
                     End If
                 End If
             Else
-                Dim teamtext As String = lstCurrentHomeTeams.Items(lstCurrentHomeTeams.SelectedIndex).ToString
+                Dim teamtext As String = lstCurrentTeamNames.Items(lstCurrentTeamNames.SelectedIndex).ToString
                 teamtext = teamtext.Trim
                 If String.IsNullOrEmpty(teamtext) = False Then
                     If lstCurrentExclusions.Items.Contains(teamtext) = False Then
@@ -1400,16 +1400,16 @@ CloseLoops1:
                 End If
             Next
 
-            'Remove names from HomeTeams that are in exclusions.
+            'Remove names from the team names that are in exclusions.
             For Each itm In lstCurrentExclusions.Items
 
                 sWork = CType(itm, String)
                 If sWork.Trim <> "" Then
                     Dim iIndex As Integer = -1
                     ' FindStringExact returns the item that is sWork, ignoring case.
-                    iIndex = lstCurrentHomeTeams.FindStringExact(sWork)
+                    iIndex = lstCurrentTeamNames.FindStringExact(sWork)
                     If iIndex >= 0 Then
-                        lstCurrentHomeTeams.Items.RemoveAt(iIndex)
+                        lstCurrentTeamNames.Items.RemoveAt(iIndex)
                     End If
                 End If
             Next
@@ -1495,7 +1495,7 @@ CloseLoops1:
         End If
     End Sub
 
-    Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles Button2.Click
+    Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles btnRemoveReplace.Click
         If lstReplaceCurrNames.SelectedIndex >= 0 Then
             UpdateReplacementList(lstReplaceCurrNames.Items(lstReplaceCurrNames.SelectedIndex).ToString, "")
             txtReplaceWith.Text = ""

@@ -19,12 +19,12 @@ Public Class NameListTests
     Public Sub ExcludedNamesLeaveThePickerSkipTheirGamesAndComeBackAtStart()
         StartForm()
         HomeNames()
-        SelectName(Form.lstCurrentHomeTeams, "Boston")
-        SelectName(Form.lstCurrentHomeTeams, "Denver")
+        SelectName(Form.lstCurrentTeamNames, "Boston")
+        SelectName(Form.lstCurrentTeamNames, "Denver")
         Form.btnAdd2Exclude.PerformClick()
         Form.btnSaveExclusions.PerformClick()
 
-        Assert.Equal({"Chicago", "Miami"}, Form.lstCurrentHomeTeams.Items.Cast(Of String))
+        Assert.Equal({"Chicago", "Miami"}, Form.lstCurrentTeamNames.Items.Cast(Of String))
         Assert.Equal({"Boston", "Denver"}, File.ReadAllLines(Path.Combine(DataFolder, "exclusions.txt")))
         Assert.Empty(HomeNames())
 
@@ -57,7 +57,7 @@ Public Class NameListTests
 
         SelectName(Form.lstReplaceCurrNames, "Boston")
         Assert.Equal("Celtics", Form.txtReplaceWith.Text)
-        Form.Button2.PerformClick()
+        Form.btnRemoveReplace.PerformClick()
         Assert.Equal("", Form.txtReplaceWith.Text)
         Assert.Empty(File.ReadAllLines(Path.Combine(DataFolder, "replace.txt")))
         Assert.Equal({"Boston", "Chicago"}, HomeNames())
