@@ -220,7 +220,7 @@ Public Class frmMain
         If sRootNode.Trim = "" Then Return False
 
         Dim fFileName As String = _SaveScoresPath
-        Dim iMon As Integer
+        Dim iHour As Integer
 
         Dim bGetOut As Boolean
         If (File.Exists(fFileName) = False) Then
@@ -262,7 +262,7 @@ Public Class frmMain
             xpItr = xpNav.Select(sRootNode) 'select root node for sport
         Catch ex As Exception
             If ex.Message IsNot Nothing Then
-                LOG("getGameBySport -> " & ex.Message.ToString, MessageType.IsError)
+                LOG("getGameBySport -> " & ex.Message, MessageType.IsError)
             End If
             bGetOut = True
         End Try
@@ -301,9 +301,9 @@ Public Class frmMain
 
             ' GetAttribute returns an empty string for a missing attribute, so a game with any
             ' blank date part is skipped by the checks below.
-            GameYear = xpGameChild.Current.GetAttribute("year", "").ToString
-            GameMonth = xpGameChild.Current.GetAttribute("month", "").ToString
-            GameDate = xpGameChild.Current.GetAttribute("date", "").ToString
+            GameYear = xpGameChild.Current.GetAttribute("year", "")
+            GameMonth = xpGameChild.Current.GetAttribute("month", "")
+            GameDate = xpGameChild.Current.GetAttribute("date", "")
 
             Dim dtThisGame As DateTime = Nothing
 
@@ -312,46 +312,46 @@ Public Class frmMain
 
 
                     Try
-                        dtThisGame = New DateTime(GameYear.Trim.ToLower(), GameMonth.Trim.ToLower(), GameDate.Trim.ToLower())
+                        dtThisGame = New DateTime(GameYear.Trim, GameMonth.Trim, GameDate.Trim)
                     Catch ex As Exception
 
                     End Try
 
                     If dtThisGame.Year.ToString("0000") <> "0001" Then
-                        Dim bYear As Boolean = False
+                        Dim bDateValid As Boolean = False
                         ' The feed date is compared as-is with the local calendar date;
                         ' GameTimeAdjust is not applied to it.
                         If _OTSSettings.OnlyGamesToday = True And dtThisGame.Date = Now.Date Then
-                            bYear = True
+                            bDateValid = True
                         ElseIf _OTSSettings.OnlyGamesToday = False Then
-                            bYear = True
+                            bDateValid = True
                         End If
 
 
-                        If bYear = True Then
+                        If bDateValid = True Then
                             LOG("Date is valid based on settings-Parse", MessageType.Information)
                             xpGameChild.Current.MoveToParent()
                             'GetTime
                             Dim Hour As String = ""
                             Dim Minute As String = ""
-                            Dim sTMR As String = ""
-                            Dim GameTSM As String = "A"
+                            Dim sStartTime As String = ""
+                            Dim GameAMPM As String = "A"
                             xpGameChild = xpGame.SelectChildren("time", "")
                             xpGameChild.MoveNext()
-                            Hour = xpGameChild.Current.GetAttribute("hour", "").ToString
-                            Minute = xpGameChild.Current.GetAttribute("minute", "").ToString
+                            Hour = xpGameChild.Current.GetAttribute("hour", "")
+                            Minute = xpGameChild.Current.GetAttribute("minute", "")
 
                             If Hour.Trim <> "" And Minute.Trim <> "" Then
                                 If IsNumeric(Hour) And IsNumeric(Minute) Then
-                                    iMon = Hour.Trim
-                                    iMon = iMon + _OTSSettings.GameTimeAdjust
+                                    iHour = Hour.Trim
+                                    iHour = iHour + _OTSSettings.GameTimeAdjust
 
-                                    If iMon > 0 Then
-                                        If iMon >= 12 Then
-                                            If iMon > 12 Then iMon = iMon - 12
-                                            GameTSM = "P"
+                                    If iHour > 0 Then
+                                        If iHour >= 12 Then
+                                            If iHour > 12 Then iHour = iHour - 12
+                                            GameAMPM = "P"
                                         End If
-                                        sTMR = iMon.ToString & ":" & Minute.ToString & GameTSM
+                                        sStartTime = iHour.ToString & ":" & Minute & GameAMPM
                                     End If
 
                                 End If
@@ -365,8 +365,8 @@ Public Class frmMain
 
                             xpGameChild = xpGame.SelectChildren("gamestate", "")
                             xpGameChild.MoveNext()
-                            GameStatus = xpGameChild.Current.GetAttribute("status-id", "").ToString 'get current game status)
-                            sQ = xpGameChild.Current.GetAttribute("quarter", "").ToString
+                            GameStatus = xpGameChild.Current.GetAttribute("status-id", "") 'get current game status)
+                            sQ = xpGameChild.Current.GetAttribute("quarter", "")
 
                             ' Quarters "1" to "8" become "1st Qtr" to "8th Qtr". Any other value
                             ' passes through unchanged, and a blank one becomes "0" further down.
@@ -402,7 +402,7 @@ Public Class frmMain
                                     'Game Has not started / pregame
                                     If _OTSSettings.ShowPreGame = True Then
                                         bGetOut2 = False
-                                        sQ = If(sTMR <> "", sTMR, "PreGame")
+                                        sQ = If(sStartTime <> "", sStartTime, "PreGame")
                                     Else
                                         bGetOut2 = True
                                     End If
@@ -427,27 +427,27 @@ Public Class frmMain
                                 xpGameChild.Current.MoveToParent()
                                 xpGameChild = xpGame.SelectChildren("home-team", "")
                                 xpGameChild.MoveNext()
-                                Dim sLocale As String = ""
+                                Dim sNameSrc As String = ""
                                 ' Any name source other than city, name or alias falls back to
                                 ' city. The same source is used for both teams: city reads
                                 ' team-city@city, while name and alias read team-name@name or
                                 ' team-name@alias.
                                 If _OTSSettings.XPathNameSrc.Trim = "city" Or _OTSSettings.XPathNameSrc.Trim = "name" Or _OTSSettings.XPathNameSrc.Trim = "alias" Then
-                                    sLocale = _OTSSettings.XPathNameSrc.Trim
+                                    sNameSrc = _OTSSettings.XPathNameSrc.Trim
                                 Else
-                                    sLocale = "city"
+                                    sNameSrc = "city"
                                 End If
-                                Dim HomeCity As String = ""
-                                Select Case sLocale
+                                Dim HomeName As String = ""
+                                Select Case sNameSrc
                                     Case "city"
                                         xpGameChild.Current.MoveToChild("team-city", "")
-                                        HomeCity = xpGameChild.Current.GetAttribute("city", "").ToString
+                                        HomeName = xpGameChild.Current.GetAttribute("city", "")
                                     Case "name"
                                         xpGameChild.Current.MoveToChild("team-name", "")
-                                        HomeCity = xpGameChild.Current.GetAttribute("name", "").ToString
+                                        HomeName = xpGameChild.Current.GetAttribute("name", "")
                                     Case "alias"
                                         xpGameChild.Current.MoveToChild("team-name", "")
-                                        HomeCity = xpGameChild.Current.GetAttribute("alias", "").ToString
+                                        HomeName = xpGameChild.Current.GetAttribute("alias", "")
                                 End Select
 
                                 ' The navigator walks team, then linescore, then back up twice to
@@ -455,7 +455,7 @@ Public Class frmMain
                                 xpGameChild.Current.MoveToParent()
                                 xpGameChild.Current.MoveToChild("linescore", "")
                                 Dim HomeScore As String = ""
-                                HomeScore = xpGameChild.Current.GetAttribute("score", "").ToString
+                                HomeScore = xpGameChild.Current.GetAttribute("score", "")
                                 ' A missing score becomes "0", so among the required fields only a
                                 ' blank team name can fail the check below.
                                 If HomeScore.Trim = "" Then
@@ -468,27 +468,27 @@ Public Class frmMain
                                 xpGameChild = xpGame.SelectChildren("visiting-team", "")
                                 xpGameChild.MoveNext()
                                 Dim VisitorName As String = ""
-                                Select Case sLocale
+                                Select Case sNameSrc
                                     Case "city"
                                         xpGameChild.Current.MoveToChild("team-city", "")
-                                        VisitorName = xpGameChild.Current.GetAttribute("city", "").ToString
+                                        VisitorName = xpGameChild.Current.GetAttribute("city", "")
                                     Case "name"
                                         xpGameChild.Current.MoveToChild("team-name", "")
-                                        VisitorName = xpGameChild.Current.GetAttribute("name", "").ToString
+                                        VisitorName = xpGameChild.Current.GetAttribute("name", "")
                                     Case "alias"
                                         xpGameChild.Current.MoveToChild("team-name", "")
-                                        VisitorName = xpGameChild.Current.GetAttribute("alias", "").ToString
+                                        VisitorName = xpGameChild.Current.GetAttribute("alias", "")
                                 End Select
                                 xpGameChild.Current.MoveToParent()
                                 xpGameChild.Current.MoveToChild("linescore", "")
                                 Dim VisitorScore As String = ""
-                                VisitorScore = xpGameChild.Current.GetAttribute("score", "").ToString
+                                VisitorScore = xpGameChild.Current.GetAttribute("score", "")
                                 If VisitorScore.Trim = "" Then
                                     VisitorScore = "0"
                                 End If
                                 'HAS A GAME QUARTER
                                 'If the quarter has ended, then Status id chages to one. 
-                                If HomeCity.Trim <> "" And VisitorName.Trim <> "" And HomeScore.Trim <> "" And VisitorScore.Trim <> "" Then
+                                If HomeName.Trim <> "" And VisitorName.Trim <> "" And HomeScore.Trim <> "" And VisitorScore.Trim <> "" Then
 
                                     If sQ.Trim = "" Then
                                         sQ = "0"
@@ -498,7 +498,7 @@ Public Class frmMain
 
                                     With cGameData
 
-                                        .HomeName = HomeCity.Trim
+                                        .HomeName = HomeName.Trim
                                         .VisitorName = VisitorName.Trim
                                         .HomeScore = HomeScore.Trim
                                         .VisitorScore = VisitorScore.Trim
@@ -508,7 +508,7 @@ Public Class frmMain
 
                                     ' Names go to the pickers before exclusion and replacement, so
                                     ' both pickers always list the feed spelling.
-                                    AddTeamName(HomeCity.Trim)
+                                    AddTeamName(HomeName.Trim)
                                     AddTeamName(VisitorName.Trim)
 
                                     Dim bExclusions As Boolean = False
@@ -678,33 +678,32 @@ CloseLoops1:
             Exit Sub
         End If
 
-        Dim start As Integer = 0
-        ' With 2 games of 5 slots, ZTillEnd is 9: x runs 0 and 5, so slots 0-4 are OTS0_* and
+        ' With 2 games of 5 slots, LastVbl is 9: x runs 0 and 5, so slots 0-4 are OTS0_* and
         ' slots 5-9 are OTS1_*.
-        Dim ZTillEnd As Integer = (NumOfVBLsPerGame * NumGames) - 1
-        Dim x, nextrow, GameNum, i As Integer
+        Dim LastVbl As Integer = (NumOfVBLsPerGame * NumGames) - 1
+        Dim x, GameNum, VblNum As Integer
 
-        For x = start To ZTillEnd Step NumOfVBLsPerGame 'based on number of Vbls
-            For GameNum = 0 To (NumOfVBLsPerGame - 1)
+        For x = 0 To LastVbl Step NumOfVBLsPerGame 'based on number of Vbls
+            For VblNum = 0 To (NumOfVBLsPerGame - 1)
                 ' x is always a multiple of NumOfVBLsPerGame, so this division is exact and gives
                 ' the game number.
-                nextrow = CInt(x / NumOfVBLsPerGame)
+                GameNum = CInt(x / NumOfVBLsPerGame)
 
-                Select Case GameNum
+                Select Case VblNum
                     Case 0
-                        WriteRegistryVBL(x + GameNum, nextrow.ToString, "OTS" & nextrow.ToString & "_HomeName")
+                        WriteRegistryVBL(x + VblNum, GameNum.ToString, "OTS" & GameNum.ToString & "_HomeName")
                     Case 1
-                        WriteRegistryVBL(x + GameNum, "###", "OTS" & nextrow.ToString & "_HomeScore")
+                        WriteRegistryVBL(x + VblNum, "###", "OTS" & GameNum.ToString & "_HomeScore")
                     Case 2
-                        WriteRegistryVBL(x + GameNum, nextrow.ToString, "OTS" & nextrow.ToString & "_VisitorName")
+                        WriteRegistryVBL(x + VblNum, GameNum.ToString, "OTS" & GameNum.ToString & "_VisitorName")
                     Case 3
-                        WriteRegistryVBL(x + GameNum, "###", "OTS" & nextrow.ToString & "_VisitorScore")
+                        WriteRegistryVBL(x + VblNum, "###", "OTS" & GameNum.ToString & "_VisitorScore")
                     Case 4
-                        WriteRegistryVBL(x + GameNum, "#:" & nextrow.ToString, "OTS" & nextrow.ToString & "_Status")
+                        WriteRegistryVBL(x + VblNum, "#:" & GameNum.ToString, "OTS" & GameNum.ToString & "_Status")
                     ' Used only when VBLsPerGame is 6 or more; any slot past 5 in a game is left
                     ' unwritten.
                     Case 5
-                        WriteRegistryVBL(x + GameNum, "#:" & nextrow.ToString, "GamePeriod:" & nextrow.ToString)
+                        WriteRegistryVBL(x + VblNum, "#:" & GameNum.ToString, "GamePeriod:" & GameNum.ToString)
                 End Select
 
             Next
@@ -737,9 +736,9 @@ CloseLoops1:
         If IsNumeric(RegistryVblNumber) = False Then Return ""
         If RegistryVblNumber < 0 Then Return ""
 
-        Dim sVblnumString As Byte() = System.Text.Encoding.UTF8.GetBytes(CStr(RegistryVblNumber))
-        Dim sVblDescString As Byte() = System.Text.Encoding.UTF8.GetBytes(VblDesc.Trim)
-        Dim sVblValueString As Byte() = System.Text.Encoding.UTF8.GetBytes(VblValue.Trim)
+        Dim bVblNumber As Byte() = System.Text.Encoding.UTF8.GetBytes(CStr(RegistryVblNumber))
+        Dim bVblDesc As Byte() = System.Text.Encoding.UTF8.GetBytes(VblDesc.Trim)
+        Dim bVblValue As Byte() = System.Text.Encoding.UTF8.GetBytes(VblValue.Trim)
 
         Dim bArr() As Byte = {91, 80}
         Dim UB As Integer
@@ -748,24 +747,24 @@ CloseLoops1:
         ' empty value or description adds none, so two 42 bytes end up side by side. Fields are
         ' not escaped, so a value holding the character with code 42 cannot be told apart from the
         ' separators.
-        ReDim Preserve bArr(UB + sVblnumString.Length)
-        sVblnumString.CopyTo(bArr, UB + 1)
+        ReDim Preserve bArr(UB + bVblNumber.Length)
+        bVblNumber.CopyTo(bArr, UB + 1)
 
         UB = bArr.GetUpperBound(0)
         ReDim Preserve bArr(UB + 1)
         bArr(UB + 1) = 42
 
         UB = bArr.GetUpperBound(0)
-        ReDim Preserve bArr(UB + sVblValueString.Length)
-        sVblValueString.CopyTo(bArr, UB + 1)
+        ReDim Preserve bArr(UB + bVblValue.Length)
+        bVblValue.CopyTo(bArr, UB + 1)
 
         UB = bArr.GetUpperBound(0)
         ReDim Preserve bArr(UB + 1)
         bArr(UB + 1) = 42
 
         UB = bArr.GetUpperBound(0)
-        ReDim Preserve bArr(UB + sVblDescString.Length)
-        sVblDescString.CopyTo(bArr, UB + 1)
+        ReDim Preserve bArr(UB + bVblDesc.Length)
+        bVblDesc.CopyTo(bArr, UB + 1)
 
         UB = bArr.GetUpperBound(0)
         ReDim Preserve bArr(UB + 1)
@@ -833,7 +832,7 @@ CloseLoops1:
             tmrStepper.Interval = 5000
         End If
 
-        Dim sGameIndex As Integer = 0
+        Dim iGameIndex As Integer = 0
         Dim NumberOfGamesPerPage As Integer
         If IsNumeric(txtGamesPerPage.Text) = False Then
             LOG("Games Per Page Setting is INVALID", MessageType.IsError)
@@ -856,14 +855,14 @@ CloseLoops1:
             'Has Enough Rows
             Dim iRow As Integer = 0
             Dim iGameCount As Integer = 0
-            For sGameIndex = iStepperBookmark To (iStepperBookmark + (NumberOfGamesPerPage - 1))
+            For iGameIndex = iStepperBookmark To (iStepperBookmark + (NumberOfGamesPerPage - 1))
                 ' Slots are always 5 per game at offsets 0, 5, 10 and so on. This matches the
                 ' numbering in InitRegistryValues only when VBLsPerGame is 5.
-                WriteRegistryVBL(iRow, _lstRSSScores.Item(sGameIndex).HomeName, "OTS" & iGameCount.ToString & "_HomeName")
-                WriteRegistryVBL(iRow + 1, _lstRSSScores.Item(sGameIndex).HomeScore, "OTS" & iGameCount.ToString & "_HomeScore")
-                WriteRegistryVBL(iRow + 2, _lstRSSScores.Item(sGameIndex).VisitorName, "OTS" & iGameCount.ToString & "_VisitorName")
-                WriteRegistryVBL(iRow + 3, _lstRSSScores.Item(sGameIndex).VisitorScore, "OTS" & iGameCount.ToString & "_VisitorScore")
-                WriteRegistryVBL(iRow + 4, _lstRSSScores.Item(sGameIndex).Status, "OTS" & iGameCount.ToString & "_Status")
+                WriteRegistryVBL(iRow, _lstRSSScores.Item(iGameIndex).HomeName, "OTS" & iGameCount.ToString & "_HomeName")
+                WriteRegistryVBL(iRow + 1, _lstRSSScores.Item(iGameIndex).HomeScore, "OTS" & iGameCount.ToString & "_HomeScore")
+                WriteRegistryVBL(iRow + 2, _lstRSSScores.Item(iGameIndex).VisitorName, "OTS" & iGameCount.ToString & "_VisitorName")
+                WriteRegistryVBL(iRow + 3, _lstRSSScores.Item(iGameIndex).VisitorScore, "OTS" & iGameCount.ToString & "_VisitorScore")
+                WriteRegistryVBL(iRow + 4, _lstRSSScores.Item(iGameIndex).Status, "OTS" & iGameCount.ToString & "_Status")
 
                 iRow = iRow + 5
                 iGameCount = iGameCount + 1
@@ -879,13 +878,13 @@ CloseLoops1:
             Dim iRow As Integer = 0
             Dim iGameCount As Integer = 0
 
-            For sGameIndex = iStepperBookmark To (iStepperBookmark + (NumberOfGamesPerPage - 1))
-                If sGameIndex < _lstRSSScores.Count Then
-                    WriteRegistryVBL(iRow, _lstRSSScores.Item(sGameIndex).HomeName, "OTS" & iGameCount.ToString & "_HomeName")
-                    WriteRegistryVBL(iRow + 1, _lstRSSScores.Item(sGameIndex).HomeScore, "OTS" & iGameCount.ToString & "_HomeScore")
-                    WriteRegistryVBL(iRow + 2, _lstRSSScores.Item(sGameIndex).VisitorName, "OTS" & iGameCount.ToString & "_VisitorName")
-                    WriteRegistryVBL(iRow + 3, _lstRSSScores.Item(sGameIndex).VisitorScore, "OTS" & iGameCount.ToString & "_VisitorScore")
-                    WriteRegistryVBL(iRow + 4, _lstRSSScores.Item(sGameIndex).Status, "OTS" & iGameCount.ToString & "_Status")
+            For iGameIndex = iStepperBookmark To (iStepperBookmark + (NumberOfGamesPerPage - 1))
+                If iGameIndex < _lstRSSScores.Count Then
+                    WriteRegistryVBL(iRow, _lstRSSScores.Item(iGameIndex).HomeName, "OTS" & iGameCount.ToString & "_HomeName")
+                    WriteRegistryVBL(iRow + 1, _lstRSSScores.Item(iGameIndex).HomeScore, "OTS" & iGameCount.ToString & "_HomeScore")
+                    WriteRegistryVBL(iRow + 2, _lstRSSScores.Item(iGameIndex).VisitorName, "OTS" & iGameCount.ToString & "_VisitorName")
+                    WriteRegistryVBL(iRow + 3, _lstRSSScores.Item(iGameIndex).VisitorScore, "OTS" & iGameCount.ToString & "_VisitorScore")
+                    WriteRegistryVBL(iRow + 4, _lstRSSScores.Item(iGameIndex).Status, "OTS" & iGameCount.ToString & "_Status")
 
                     iRow = iRow + 5
                     iGameCount = iGameCount + 1
