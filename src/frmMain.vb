@@ -633,12 +633,12 @@ CloseLoops1:
         _TCPClient.Server_Port = 1001
         _TCPClient.ConnectToServer()
 
-        Dim bMain As Boolean = ReadGlobProgramSettings()
+        Dim bSettingsRead As Boolean = ReadGlobProgramSettings()
 
         ' ReadGlobProgramSettings also returns True when no settings file exists, so a first run
         ' starts on clsTSNSettings defaults. It returns False only when reading fails; then
         ' nothing starts until Save.
-        If bMain = True Then
+        If bSettingsRead = True Then
             tmrStart.Enabled = True
         End If
 
@@ -1043,13 +1043,8 @@ CloseLoops1:
 
             File.WriteAllText(sFolder, s)
 
-            sFolder = Nothing
             c.Close()
-            x = Nothing
-            s = Nothing
             c.Dispose()
-            c = Nothing
-            s = Nothing
             GC.Collect()
         Catch ex As Exception
 
@@ -1068,27 +1063,17 @@ CloseLoops1:
         Dim x As System.Xml.Serialization.XmlSerializer
         Dim c As System.IO.StreamReader
         If File.Exists(sFolder) = True Then
-            Dim bgetOut As Boolean = False
             Try
                 x = New System.Xml.Serialization.XmlSerializer(_OTSSettings.GetType)
                 c = New System.IO.StreamReader(sFolder)
                 _OTSSettings = CType(x.Deserialize(c), clsTSNSettings)
-                Dim sA As String = _OTSSettings.rssURL
                 c.Close()
             Catch ex As Exception
-                If ex.Message IsNot Nothing Then
-                End If
                 If c IsNot Nothing Then c.Close()
                 Return False
             End Try
-
-            If bgetOut = True Then
-                Return False
-            End If
         End If
 
-        c = Nothing
-        x = Nothing
         Return True
 
     End Function
@@ -1193,11 +1178,11 @@ CloseLoops1:
     ''' unreadable or zero-line file, without touching the list.
     ''' </summary>
     Private Function LoadExclusions(ByRef _lst As List(Of String)) As Boolean
-        Dim sFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\ObraVia\ots\exclusions.txt"
-        If File.Exists(sFolder) Then
+        Dim filepath As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\ObraVia\ots\exclusions.txt"
+        If File.Exists(filepath) Then
             Dim sWorking() As String
             Try
-                sWorking = File.ReadAllLines(sFolder)
+                sWorking = File.ReadAllLines(filepath)
             Catch ex As Exception
                 Return False
             End Try
@@ -1236,14 +1221,13 @@ CloseLoops1:
         If lstCurrentExclusions.SelectedIndex >= 0 Then
             If lstExclusions Is Nothing = False Then
                 If lstCurrentExclusions.SelectedItems.Count > 1 Then
-                    Dim Removal As Boolean
                     sTeamText = ""
                     For Each item In lstCurrentExclusions.SelectedItems
                         sTeamText = CType(item, String)
                         If String.IsNullOrEmpty(sTeamText.Trim) = False Then
 
                             SyncLock lstExclusions
-                                Removal = lstExclusions.Remove(sTeamText.Trim)
+                                lstExclusions.Remove(sTeamText.Trim)
                             End SyncLock
                         End If
 
@@ -1251,9 +1235,8 @@ CloseLoops1:
                 Else
 
                     Dim sTextOnly As String = lstCurrentExclusions.Items(lstCurrentExclusions.SelectedIndex).ToString.Trim
-                    Dim removal As Boolean
                     SyncLock lstExclusions
-                        removal = lstExclusions.Remove(sTextOnly)
+                        lstExclusions.Remove(sTextOnly)
                     End SyncLock
                 End If
 
@@ -1308,11 +1291,11 @@ CloseLoops1:
         SyncLock lstExclusions
             outputstream = File.Create(filepath)
             For Each strItem In lstExclusions
-                If CType(strItem, String) Is Nothing = False Then
-                    If CType(strItem, String).Trim() <> "" Then
+                If strItem Is Nothing = False Then
+                    If strItem.Trim() <> "" Then
                         ' Written as ASCII, so a non-ASCII character is stored as '?' and will not
                         ' match the feed name after a reload.
-                        Dim stringdata As Byte() = System.Text.Encoding.ASCII.GetBytes(CType(strItem, String) & vbNewLine)
+                        Dim stringdata As Byte() = System.Text.Encoding.ASCII.GetBytes(strItem & vbNewLine)
                         outputstream.Write(stringdata, 0, stringdata.Length)
                     End If
                 End If
@@ -1335,7 +1318,7 @@ CloseLoops1:
             End If
 
             'Replace List
-            If lstReplaceCurrNames.Items.Contains(Name.Trim) = False And lstReplaceCurrNames.Items.Contains(Name.Trim) = False Then
+            If lstReplaceCurrNames.Items.Contains(Name.Trim) = False Then
                 lstReplaceCurrNames.Items.Add(Name.Trim)
             End If
         End If
@@ -1426,11 +1409,11 @@ CloseLoops1:
     ''' and duplicates are kept, then the list is sorted.
     ''' </summary>
     Private Function LoadReplacements(ByRef _lst As List(Of String)) As Boolean
-        Dim sFolder As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\ObraVia\ots\replace.txt"
-        If File.Exists(sFolder) Then
+        Dim filepath As String = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData) & "\ObraVia\ots\replace.txt"
+        If File.Exists(filepath) Then
             Dim sWorking() As String
             Try
-                sWorking = File.ReadAllLines(sFolder)
+                sWorking = File.ReadAllLines(filepath)
             Catch ex As Exception
                 Return False
             End Try
@@ -1564,7 +1547,6 @@ CloseLoops1:
 
             If _lstReplaceNames Is Nothing = False Then
                 If _lstReplaceNames.Count > 0 Then
-                    Dim sWorking As String = ""
                     Dim bFound As Boolean = False
                     Dim i As Integer
                     For i = 0 To _lstReplaceNames.Count - 1 Step 1
