@@ -16,7 +16,7 @@ Public Class clsPersistantTCPClient
     ''' <summary>
     ''' Milliseconds without a read or send before a heartbeat is queued; 10000 is 10 seconds.
     ''' </summary>
-    Private client_rcv_timeout As Integer = 10000
+    Private heartbeat_timeout As Integer = 10000
     Public Server_Port As Integer = 1001
     Public Server_IPAddress As String = ""
     Public OnConnectMessage As String = ""
@@ -185,7 +185,7 @@ Public Class clsPersistantTCPClient
                         End SyncLock
                     End If
                     dtLastIO = Now
-                ElseIf Now > dtLastIO.AddMilliseconds(client_rcv_timeout) Then
+                ElseIf Now > dtLastIO.AddMilliseconds(heartbeat_timeout) Then
                     ' Goes through the queue and is written on the next pass.
                     EnqueueCommand(System.Text.Encoding.ASCII.GetBytes("heartbeat" & vbLf))
                     dtLastIO = Now

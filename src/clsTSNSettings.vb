@@ -10,8 +10,8 @@ Public Class clsTSNSettings
     ''' <summary>
     ''' VBLsPerGame starts at 5; PageDelay and GamesPerPage start at 0.
     ''' </summary>
-    Private _VPG As Integer = 5
-    Private _PLD As Integer = 0
+    Private _VBLsPerGame As Integer = 5
+    Private _PageDelay As Integer = 0
     Private _GamesPerPage As Integer = 0
     Private _rssURL As String = ""
     ''' <summary>
@@ -36,19 +36,19 @@ Public Class clsTSNSettings
 
     Property VBLsPerGame() As Integer
         Get
-            Return _VPG
+            Return _VBLsPerGame
         End Get
         Set(ByVal value As Integer)
-            _VPG = value
+            _VBLsPerGame = value
         End Set
     End Property
 
     Property PageDelay() As Integer
         Get
-            Return _PLD
+            Return _PageDelay
         End Get
         Set(ByVal value As Integer)
-            _PLD = value
+            _PageDelay = value
         End Set
     End Property
 
