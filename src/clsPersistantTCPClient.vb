@@ -169,7 +169,6 @@ Public Class clsPersistantTCPClient
                     ' DataReceived is raised from ProgressChanged, on the thread that started the
                     ' worker when it has a synchronization context.
                     backgroundWorker.ReportProgress(0, bytes)
-                    Erase bytes
                     dtLastIO = Now
                 ElseIf commandQueue.Count > 0 Then
                     If commandQueue(0) IsNot Nothing Then

@@ -165,8 +165,6 @@ Public Class frmMain
             Return False
         End Try
 
-        sRSP = Nothing
-
         LOG("RequestScoresXML->XMLFile Build Complete.", MessageType.Information)
 
         Dim fInfo As FileInfo
@@ -232,7 +230,6 @@ Public Class frmMain
                 LOG("xml is EMPTY", MessageType.IsError)
                 Return False
             End If
-            fInfo = Nothing
         End If
 
         bGetOut = False
