@@ -1474,7 +1474,7 @@ CloseLoops1:
         End If
     End Sub
 
-    Private Sub Button2_Click(sender As System.Object, e As System.EventArgs) Handles btnRemoveReplace.Click
+    Private Sub btnRemoveReplace_Click(sender As System.Object, e As System.EventArgs) Handles btnRemoveReplace.Click
         If lstReplaceCurrNames.SelectedIndex >= 0 Then
             UpdateReplacementList(lstReplaceCurrNames.Items(lstReplaceCurrNames.SelectedIndex).ToString, "")
             txtReplaceWith.Text = ""
