@@ -314,7 +314,7 @@ Public Class frmMain
 
                     End Try
 
-                    If dtThisGame.Year.ToString("0000") <> "0001" Then
+                    If dtThisGame.Year <> 1 Then
                         Dim bDateValid As Boolean = False
                         ' The feed date is compared as-is with the local calendar date;
                         ' GameTimeAdjust is not applied to it.
